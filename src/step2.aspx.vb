@@ -28,30 +28,12 @@ Public Class upgrades_step2
     Inherits System.Web.UI.Page
     Implements System.Web.SessionState.IRequiresSessionState
 
-    Protected WithEvents litHead As Global.System.Web.UI.WebControls.Literal
     Protected WithEvents RadCodeBlock1 As Global.Telerik.Web.UI.RadCodeBlock
-    Protected WithEvents Head1 As Global.System.Web.UI.HtmlControls.HtmlHead
     Protected WithEvents RadScriptManager1 As Global.Telerik.Web.UI.RadScriptManager
     Protected WithEvents RadAjaxManager1 As Global.Telerik.Web.UI.RadAjaxManager
-    Protected WithEvents PasswordstateLogo As Global.System.Web.UI.HtmlControls.HtmlImage
-    Protected WithEvents Image2 As Global.System.Web.UI.WebControls.Image
-    Protected WithEvents CurrentBuildLabel As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents ProposedBuildLabel As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents SchemaNotificationDiv As Global.System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents RadTabStrip1 As Global.Telerik.Web.UI.RadTabStrip
-    Protected WithEvents UpgradeProgress As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents UpgradePage As Global.Telerik.Web.UI.RadPageView
     Protected WithEvents RadMultiPage1 As Global.Telerik.Web.UI.RadMultiPage
-    Protected WithEvents StatusLabel As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents loadingImage1 As Global.System.Web.UI.WebControls.Image
-    Protected WithEvents BeginUpgradeButton As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents UpgradeDiv As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents UpgradeButton As Global.System.Web.UI.WebControls.LinkButton
-    Protected WithEvents UpgradeValid As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents UpgradeBuildNo As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents OldBuildNo As Global.System.Web.UI.WebControls.TextBox
-    Protected WithEvents PopUpMessage As Global.System.Web.UI.HtmlControls.HtmlGenericControl
-    Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
 
     ''' <summary>

@@ -672,8 +672,11 @@ Partial Public Class upgrades_step2_aspx
         ctrl.Rows = 14
         ' Exempts this box from request validation under 4.5 request validation mode. A posted
         ' progress log containing characters such as < then raises no validation error, even
-        ' though FrameworkInitialize turns on validation for the rest of the request.
+        ' though FrameworkInitialize turns on validation for the rest of the request. Mono's
+        ' System.Web has no ValidateRequestMode, so a build for Mono (MONO) leaves the line out.
+#If Not MONO Then
         ctrl.ValidateRequestMode = System.Web.UI.ValidateRequestMode.Disabled
+#End If
         CType(ctrl, System.Web.UI.IAttributeAccessor).SetAttribute("style", "line-height: 20px;")
         Me.__PageInspector_SetTraceData(New Object() {ctrl, Nothing, 9709, 181, False})
         Return ctrl

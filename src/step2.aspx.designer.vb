@@ -1,8 +1,7 @@
 Option Strict On
 Option Explicit On
 
-Namespace ASP
-Partial Public Class upgrades_step2_aspx
+Partial Public Class upgrades_step2
 
     '''<summary>
     '''Head1 control.
@@ -166,4 +165,3 @@ Partial Public Class upgrades_step2_aspx
     '''</remarks>
     Protected WithEvents PopUpMessage As Global.System.Web.UI.HtmlControls.HtmlGenericControl
 End Class
-End Namespace
