@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.IO
 
 Namespace Passwordstate
@@ -35,7 +34,6 @@ Namespace Passwordstate
             Next
             UpdateUpgradeLogFile("Build " & buildNo & " completed successfully.")
         End Sub
-
 
         ' Deleted a stored procedure
         Public Sub Build_7583_Updates()

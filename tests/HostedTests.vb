@@ -1,6 +1,6 @@
 ''' <summary>
 ''' What a response can't show: the sign-in redirects that the licence refusal overrides on every
-''' first load, and CheckAppSettingsEncrypted.
+''' first load, the replication check's error path, and CheckAppSettingsEncrypted.
 ''' </summary>
 Public Class HostedTests
 
@@ -27,6 +27,19 @@ Public Class HostedTests
         ' mode is recorded.
         Execute("UPDATE [SystemSettings] SET [AuthenticationOption] = @Option", "@Option", 19)
         Assert.Equal("/upgrades/auth/saml.aspx", host.SignInRedirect("alice", False))
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorInTheReplicationCheckIsLoggedAsDebugInfo()
+        ' A build number that the schema-change filter can't parse.
+        Execute("CREATE TABLE [syspublications] ([pubid] int NULL)")
+
+        PageHost.Create(SiteConfig).CheckReplication("7580 7590")
+
+        Dim logged As DataRow = Query("SELECT [Category], [Details], [Level] FROM [DebugInfo]").Rows.Cast(Of DataRow)().Single()
+        Assert.Equal("General Error", logged("Category"))
+        Assert.StartsWith("Error Code = ", CStr(logged("Details")))
+        Assert.Equal("Error", logged("Level"))
     End Sub
 
     <Fact>

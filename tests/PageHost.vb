@@ -27,22 +27,33 @@ Public Class PageHost
 
     ''' <summary>
     ''' Where CheckUserCanPerformUpgrade sends a request that the host signed in as logonUser (empty
-    ''' for none), with these session values.
+    ''' for none).
     ''' </summary>
     Public Function SignInRedirect(logonUser As String, formsBasedAuthentication As Boolean) As String
+        PageInRequest(logonUser, "FormsBasedAuthentication", formsBasedAuthentication).CheckUserCanPerformUpgrade()
+        Return HttpContext.Current.Response.RedirectLocation
+    End Function
+
+    Public Sub CheckReplication(buildNo As String)
+        PageInRequest("alice", "BuildNo", buildNo).CheckDatabaseReplicationExists()
+    End Sub
+
+    ''' <summary>The page, in a request of its own with these session values.</summary>
+    Private Function PageInRequest(logonUser As String, ParamArray sessionNamesAndValues() As Object) As ASP.upgrades_step2_aspx
         Dim context As New HttpContext(New SignedInRequest(logonUser))
         HttpContext.Current = context
         SessionStateUtility.AddHttpSessionStateToContext(context, New HttpSessionStateContainer("test", New SessionStateItemCollection(),
             New HttpStaticObjectsCollection(), 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
-        context.Session("FormsBasedAuthentication") = formsBasedAuthentication
+        For i As Integer = 0 To sessionNamesAndValues.Length - 1 Step 2
+            context.Session(CStr(sessionNamesAndValues(i))) = sessionNamesAndValues(i + 1)
+        Next
         Dim page As New ASP.upgrades_step2_aspx()
         ' Mono's Page hands out its context and Response only while it processes a request;
         ' ProcessRequest would set these fields, and then run every other check of the first load.
         Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         GetType(System.Web.UI.Page).GetField("_context", flags).SetValue(page, context)
         GetType(System.Web.UI.Page).GetField("_response", flags).SetValue(page, context.Response)
-        page.CheckUserCanPerformUpgrade()
-        Return context.Response.RedirectLocation
+        Return page
     End Function
 
     Private Class SignedInRequest

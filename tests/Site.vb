@@ -117,11 +117,12 @@ Public Module Database
     End Sub
 
     ''' <summary>The settings row as the schema makes it, at the given build; no licences, no
-    ''' replication.</summary>
+    ''' replication, nothing logged.</summary>
     Public Sub ResetDatabase(version As String, buildNo As Integer)
         Execute("UPDATE [SystemSettings] SET [Version] = @Version, [BuildNo] = @BuildNo, [Build7580Upgrade] = 1, [FIPSMode] = 0, " &
                 "[AuthenticationOption] = 0, [FormsBasedAuthentication] = 0, [MaintenanceModeUserID] = NULL", "@Version", version, "@BuildNo", buildNo)
         Execute("DELETE FROM [Licenses]")
+        Execute("DELETE FROM [DebugInfo]")
         Execute("IF OBJECT_ID('syspublications', 'U') IS NOT NULL DROP TABLE [syspublications]")
     End Sub
 End Module
