@@ -99,8 +99,8 @@ Public Class SqlEngine
             Using reader As SqliteDataReader = cmd.ExecuteReader()
                 Dim result As New StatementResult()
                 If reader.FieldCount = 0 Then
-                    result.RowCount = Math.Max(reader.RecordsAffected, 0)
-                    If Regex.IsMatch(sql, "^\s*(ALTER|CREATE|DROP)\b", RegexOptions.IgnoreCase) Then result.RowCount = -1
+                    ' A definition statement has no row count; the others count the rows they changed.
+                    If Not Regex.IsMatch(sql, "^\s*(ALTER|CREATE|DROP)\b", RegexOptions.IgnoreCase) Then result.RowCount = Math.Max(reader.RecordsAffected, 0)
                     Return result
                 End If
                 Dim declaredTypes(reader.FieldCount - 1) As String
