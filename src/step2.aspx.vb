@@ -61,8 +61,8 @@ Public Class upgrades_step2
 
 
     ''' <summary>
-    ''' First load runs the guard checks and seeds the hidden build fields. Postbacks only raise the
-    ''' time limit, and the click handler does the step.
+    ''' First load runs the guard checks and seeds the hidden build fields. Postbacks check the user
+    ''' again and raise the time limit, and the click handler does the step.
     ''' </summary>
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not Page.IsPostBack Then
@@ -113,7 +113,9 @@ Public Class upgrades_step2
         Else
 
             ' Each click of the upgrade button arrives as a postback, and one build step may run
-            ' for a long time, so the one-hour limit is needed on this path too.
+            ' for a long time, so the one-hour limit is needed on this path too. The user is checked
+            ' again first, so a postback from anyone who may not upgrade runs no step.
+            CheckUserCanPerformUpgrade()
             Server.ScriptTimeout = "3600"
             Dim rSection As New System.Web.Configuration.HttpRuntimeSection()
             rSection.ExecutionTimeout = TimeSpan.FromMinutes(60)
@@ -134,21 +136,17 @@ Public Class upgrades_step2
             If Session("Authenticated") = True Then
                 ' do nothing
             Else
-                ' An unauthenticated SAML session is sent to the SAML login only when a
-                ' maintenance-mode user is recorded. With none recorded, this method does not
-                ' redirect.
-                If Session("MaintenanceModeUserID") <> "" Then
-                    Response.Redirect("/upgrades/auth/saml.aspx", False)
-                End If
+                ' An unauthenticated SAML session is sent to the SAML login.
+                Response.Redirect("/upgrades/auth/saml.aspx")
             End If
         Else
             ' When no user can be identified, the session's FormsBasedAuthentication flag chooses
             ' between the forms login and the Active Directory login for upgrades.
             If HttpContext.Current.Session("UserID") = "" Or IsDBNull(HttpContext.Current.Session("UserID")) Then
                 If HttpContext.Current.Session("FormsBasedAuthentication") = True Then
-                    Response.Redirect("/upgrades/auth/forms.aspx", False)
+                    Response.Redirect("/upgrades/auth/forms.aspx")
                 Else
-                    Response.Redirect("/upgrades/auth/ad.aspx", False)
+                    Response.Redirect("/upgrades/auth/ad.aspx")
                 End If
             Else
                 ' An empty MaintenanceModeUserID means no one holds maintenance mode, and any
@@ -156,7 +154,7 @@ Public Class upgrades_step2
                 ' exactly, as a case-sensitive string, continues; everyone else is sent to the
                 ' upgrade-in-progress page.
                 If Session("MaintenanceModeUserID") <> "" AndAlso Session("MaintenanceModeUserID") <> Session("UserID") Then
-                    HttpContext.Current.Response.Redirect("/error/upgradeinprogress.aspx", False)
+                    HttpContext.Current.Response.Redirect("/error/upgradeinprogress.aspx")
                 End If
             End If
         End If
@@ -1094,9 +1092,9 @@ Public Class upgrades_step2
         Dim newToken As WindowsIdentity = Nothing
         Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
-        ' A single Try covers every deletion, and its Catch is empty. The first delete that
-        ' throws, for example on a locked or access-denied file, skips every deletion after it,
-        ' nothing is logged, and the caller still reports the upgrade as complete. File.Delete
+        ' A single Try covers every deletion. The first delete that throws, for example on a
+        ' locked or access-denied file, skips every deletion after it. Its error is logged as
+        ' debug info, and the caller still reports the upgrade as complete. File.Delete
         ' does not throw for a missing file, but it does throw when the file's folder is gone.
         ' Directory.Delete throws for a missing folder. The Exists checks therefore keep one
         ' already-removed item from stopping the rest of the list.
@@ -1952,7 +1950,7 @@ Public Class upgrades_step2
             End If
 
         Catch ex As Exception
-            ' do nothing
+            Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")
         End Try
 
     End Sub

@@ -1,6 +1,6 @@
 ''' <summary>
-''' What a response can't show: the sign-in redirects that the licence refusal overrides on every
-''' first load, the replication check's error path, and CheckAppSettingsEncrypted.
+''' What a response can't show readily: the sign-in redirects with the session values that decide
+''' them, the replication check's error path, and CheckAppSettingsEncrypted.
 ''' </summary>
 Public Class HostedTests
 
@@ -23,10 +23,12 @@ Public Class HostedTests
         Assert.Null(host.SignInRedirect("ALICE", False))
         Assert.Equal("/error/upgradeinprogress.aspx", host.SignInRedirect("bob", False))
 
-        ' With SAML in use, an unauthenticated session goes to the SAML sign-in while maintenance
-        ' mode is recorded.
+        ' With SAML in use, an unauthenticated session goes to the SAML sign-in, whether or not
+        ' maintenance mode is recorded.
         Execute("UPDATE [SystemSettings] SET [AuthenticationOption] = @Option", "@Option", 19)
         Assert.Equal("/upgrades/auth/saml.aspx", host.SignInRedirect("alice", False))
+        Execute("UPDATE [SystemSettings] SET [MaintenanceModeUserID] = NULL")
+        Assert.Equal("/upgrades/auth/saml.aspx", host.SignInRedirect("", False))
     End Sub
 
     <Fact>

@@ -90,6 +90,18 @@ Public Class UpgradeTests
         Assert.Equal(DBNull.Value, Query("SELECT [BuildNo] FROM [SystemSettings]").Rows(0)("BuildNo"))
     End Sub
 
+    <Fact>
+    Public Sub APostbackFromAUserWhoDoesNotHoldMaintenanceModeRunsNoStep()
+        Dim browser As New Browser("alice")
+        Dim form As Dictionary(Of String, String) = browser.Open().Form()
+        Execute("UPDATE [SystemSettings] SET [MaintenanceModeUserID] = @User", "@User", "bob")
+
+        Dim page As Page = browser.PostBack(form, "UpgradeButton")
+
+        Assert.Equal("/error/upgradeinprogress.aspx", page.Location)
+        Assert.Equal(7580, Query("SELECT [BuildNo] FROM [SystemSettings]").Rows(0)("BuildNo"))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each retired As String In RetiredFiles
             File.Delete(SitePath(retired))

@@ -613,7 +613,7 @@ Partial Public Class upgrades_step2_aspx
         ctrl.ApplyStyleSheetSkin(Me)
         ctrl.ID = "RadTabStrip1"
         ctrl.Orientation = TabStripOrientation.HorizontalTop
-        ctrl.SelectedIndex = 1
+        ctrl.SelectedIndex = 0
         ' Links the strip to RadMultiPage1 by ID string, so renaming the multipage means changing
         ' this value too.
         ctrl.MultiPageID = "RadMultiPage1"
