@@ -498,8 +498,8 @@ Public Class upgrades_step2
     Sub CheckValidAnnualSupportLicense()
 
         Dim sql As String = ""
-        ' Holds the Client Access License rows; availableLicenses2 below holds the Annual Support
-        ' rows with the same six columns.
+        ' Holds the Client Access License rows; annualSupportLicenses below holds the Annual
+        ' Support rows with the same six columns.
         Dim availableLicenses As New DataTable
         availableLicenses.Columns.Add("LicenseID")
         availableLicenses.Columns.Add("LicenseType")
@@ -508,13 +508,13 @@ Public Class upgrades_step2
         availableLicenses.Columns.Add("SupportExpires")
         availableLicenses.Columns.Add("RegistrationKey")
 
-        Dim availableLicenses2 As New DataTable
-        availableLicenses2.Columns.Add("LicenseID")
-        availableLicenses2.Columns.Add("LicenseType")
-        availableLicenses2.Columns.Add("RegistrationName")
-        availableLicenses2.Columns.Add("NoLicenses")
-        availableLicenses2.Columns.Add("SupportExpires")
-        availableLicenses2.Columns.Add("RegistrationKey")
+        Dim annualSupportLicenses As New DataTable
+        annualSupportLicenses.Columns.Add("LicenseID")
+        annualSupportLicenses.Columns.Add("LicenseType")
+        annualSupportLicenses.Columns.Add("RegistrationName")
+        annualSupportLicenses.Columns.Add("NoLicenses")
+        annualSupportLicenses.Columns.Add("SupportExpires")
+        annualSupportLicenses.Columns.Add("RegistrationKey")
 
         Dim dv As DataView
         ' A SqlDataSource created in code runs the query. Its Select call returns a DataView,
@@ -551,7 +551,7 @@ Public Class upgrades_step2
                 If (dr("NoLicenses").ToString() <> 5 And dr("NoLicenses").ToString() <> 10) Then
 
                     ' This query runs again for every Client Access License row that needs a
-                    ' support check, and each run appends to availableLicenses2 without clearing
+                    ' support check, and each run appends to annualSupportLicenses without clearing
                     ' it. With two such rows, every Annual Support row is checked twice. The
                     ' result is the same, because each row must pass the same test every time.
                     sql = "SELECT * FROM [Licenses] "
@@ -560,19 +560,19 @@ Public Class upgrades_step2
                     dv = aSds.Select(DSArgs)
 
                     For Each dr2 As DataRowView In dv
-                        availableLicenses2.Rows.Add(dr2("LicenseID"), dr2("LicenseType"), dr2("RegistrationName").ToString(), dr2("NoLicenses").ToString(), dr2("SupportExpires"), dr2("RegistrationKey").ToString())
+                        annualSupportLicenses.Rows.Add(dr2("LicenseID"), dr2("LicenseType"), dr2("RegistrationName").ToString(), dr2("NoLicenses").ToString(), dr2("SupportExpires"), dr2("RegistrationKey").ToString())
                     Next
 
                     ' No Annual Support row at all counts as expired. This redirect uses the
                     ' default endResponse, so the request ends here.
-                    If availableLicenses2.Rows.Count = 0 Then
+                    If annualSupportLicenses.Rows.Count = 0 Then
                         Response.Redirect("/error/annualsupportexpired.aspx")
 
                     Else
 
-                        For Each dr3 As DataRow In availableLicenses2.Rows
+                        For Each dr3 As DataRow In annualSupportLicenses.Rows
 
-                            If availableLicenses2.Rows.Count = 0 Then
+                            If annualSupportLicenses.Rows.Count = 0 Then
                                 HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString()
                                 Response.Redirect("/error/recordnotfound.aspx", False)
                             Else
@@ -604,7 +604,7 @@ Public Class upgrades_step2
         ' Both tables are only used inside this method and are disposed before it returns on the
         ' non-redirect path.
         availableLicenses.Dispose()
-        availableLicenses2.Dispose()
+        annualSupportLicenses.Dispose()
 
     End Sub
 
