@@ -106,7 +106,7 @@ Public Class upgrades_step2
 
             ' 3600 seconds is one hour. The setting lasts only for the current request, so it is
             ' set again on every postback, where the build steps actually run.
-            Server.ScriptTimeout = "3600"
+            Server.ScriptTimeout = 3600
             Dim rSection As New System.Web.Configuration.HttpRuntimeSection()
             rSection.ExecutionTimeout = TimeSpan.FromMinutes(60)
 
@@ -116,7 +116,7 @@ Public Class upgrades_step2
             ' for a long time, so the one-hour limit is needed on this path too. The user is checked
             ' again first, so a postback from anyone who may not upgrade runs no step.
             CheckUserCanPerformUpgrade()
-            Server.ScriptTimeout = "3600"
+            Server.ScriptTimeout = 3600
             Dim rSection As New System.Web.Configuration.HttpRuntimeSection()
             rSection.ExecutionTimeout = TimeSpan.FromMinutes(60)
         End If
@@ -332,8 +332,7 @@ Public Class upgrades_step2
             If _replicationEnabled = True Then
 
                 Dim _foundNewerBuildNoInTable As Boolean = False
-                Dim _schemaBuildChanges As New DataTable
-                _schemaBuildChanges = QuerySchemaBuildChanges()
+                Dim _schemaBuildChanges As DataTable = QuerySchemaBuildChanges()
 
                 ' This holds the upgrade back only when a listed schema-change build is newer than
                 ' the installed build. At build 8450, the entries 8459, 8488, 8501 and 8519 match,
@@ -346,7 +345,6 @@ Public Class upgrades_step2
 
                 If _foundNewerBuildNoInTable = True Then
                     SchemaNotificationDiv.Visible = True
-                    BeginUpgradeButton.Enabled = False
                     BeginUpgradeButton.Enabled = False
                     ' Clearing OnClientClick removes the client-side handler as well, so the
                     ' disabled link runs no script when clicked.
@@ -364,9 +362,9 @@ Public Class upgrades_step2
                 Response.Redirect("", True)
             Else
                 ' Log the error
-                HttpContext.Current.Session("ErrorCode") = ex.Message.ToString()
-                HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString()
-                Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")
+                HttpContext.Current.Session("ErrorCode") = ex.Message
+                HttpContext.Current.Session("stacktrace") = ex.StackTrace
+                Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message & ", StackTrace = " & ex.StackTrace, "Error")
             End If
         End Try
 
@@ -540,7 +538,7 @@ Public Class upgrades_step2
         ' The redirect does not end the request, but the loop below is skipped because the table
         ' is empty.
         If availableLicenses.Rows.Count = 0 Then
-            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString()
+            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
             Response.Redirect("/error/recordnotfound.aspx", False)
         Else
             For Each dr As DataRow In availableLicenses.Rows
@@ -573,7 +571,7 @@ Public Class upgrades_step2
                         For Each dr3 As DataRow In annualSupportLicenses.Rows
 
                             If annualSupportLicenses.Rows.Count = 0 Then
-                                HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name.ToString()
+                                HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & System.Reflection.MethodBase.GetCurrentMethod().Name
                                 Response.Redirect("/error/recordnotfound.aspx", False)
                             Else
 
@@ -621,9 +619,7 @@ Public Class upgrades_step2
             Response.Redirect("/")
         End If
 
-        Dim sql As String = ""
         Dim currentBuildNo As Integer
-        Dim newBuildNo As Integer = 0
 
         ' The step is chosen from the posted hidden field, not from the session. It must hold an
         ' integer, or CInt throws.
@@ -1074,8 +1070,7 @@ Public Class upgrades_step2
         ' browser and NextUpgradeStep is dropped. On every other click this is the only script,
         ' and NextUpgradeStep is emitted. The completion script must keep being registered before
         ' this line; registered after it, it would be ignored.
-        Dim _upgradeComplete As String = "NextUpgradeStep();"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "myJavascript", _upgradeComplete.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "myJavascript", "NextUpgradeStep();", True)
 
     End Sub
 
@@ -1085,12 +1080,6 @@ Public Class upgrades_step2
     ''' ships. It runs once, on the final click.
     ''' </summary>
     Sub RemoveOldFiles()
-
-        Dim sql As String = ""
-        Dim backupCommand As String = ""
-        Dim tokenHandle As New IntPtr(0)
-        Dim newToken As WindowsIdentity = Nothing
-        Dim impersonatedUser As WindowsImpersonationContext = Nothing
 
         ' A single Try covers every deletion. The first delete that throws, for example on a
         ' locked or access-denied file, skips every deletion after it. Its error is logged as
@@ -1950,7 +1939,7 @@ Public Class upgrades_step2
             End If
 
         Catch ex As Exception
-            Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString() & ", StackTrace = " & ex.StackTrace.ToString(), "Error")
+            Passwordstate.Common.AddDebugInfoData("General Error", "Error Code = " & ex.Message & ", StackTrace = " & ex.StackTrace, "Error")
         End Try
 
     End Sub
